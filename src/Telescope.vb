@@ -49,7 +49,7 @@ Public Class Telescope
     Private HidDevice As HIDLibrary.HidDevice
     Private ConnectedStatus As Boolean
 
-    Private DebugMode As Boolean
+    Private DebugMode As Boolean = debug
     Private formdebug As New frmDebug
 
 
@@ -263,7 +263,7 @@ Public Class Telescope
 
     Public ReadOnly Property CanSync() As Boolean Implements ASCOM.Interface.ITelescope.CanSync
         Get
-            Throw New PropertyNotImplementedException("CanSync", False)
+            Return False
         End Get
     End Property
 
@@ -292,8 +292,10 @@ Public Class Telescope
     End Function
 
     ''' <summary>
-    ''' The getter returns ConnectedStatus. The setter shows the debug form on True and hides
-    ''' and disposes it on False, but only when the debug constant is True.
+    ''' The getter returns ConnectedStatus. On True the setter finds the guider over HID and opens
+    ''' it, raising myErr_COULD_NOT_LINK where none is attached; on False it closes the guider.
+    ''' With the debug constant True, it also shows the debug form on True and hides and disposes
+    ''' it on False.
     ''' </summary>
     Public Property Connected() As Boolean Implements ASCOM.Interface.ITelescope.Connected
         Get
@@ -305,7 +307,16 @@ Public Class Telescope
                     formdebug.Hide()
                     formdebug.Dispose()
                 End If
+                HidDevice.CloseDevice()
+                ConnectedStatus = False
             Else
+                HidDeviceList = HIDLibrary.HidDevices.Enumerate(VendorID, ProductID)
+                If HidDeviceList.Length = 0 Then
+                    Err.Raise(vbObjectError + myErr_COULD_NOT_LINK, ERR_SOURCE, "USB Guider not found")
+                End If
+                HidDevice = HidDeviceList(0)
+                HidDevice.OpenDevice()
+                ConnectedStatus = True
                 If debug Then
                     formdebug.Show()
                 End If
@@ -435,12 +446,12 @@ Public Class Telescope
 
             If ReturnReport.Data(1) = &HB3 Then
                 If DebugMode = True Then
-                    formdebug.txtDebug.Text &= ("IsPulseGuide: False" & vbCrLf)
+                    formdebug.txtDebug.Text &= ("IsPulseGuide: True" & vbCrLf)
                 End If
                 ReturnVal = True
             Else
                 If DebugMode = True Then
-                    formdebug.txtDebug.Text &= ("IsPulseGuide: True" & vbCrLf)
+                    formdebug.txtDebug.Text &= ("IsPulseGuide: False" & vbCrLf)
                 End If
                 ReturnVal = False
             End If
@@ -497,14 +508,14 @@ Public Class Telescope
         Dim DecAxisRev As Integer
 
         ' Get the profile RA Axis Reversal value and test for 1 before setting the numeric equivalent
-        If TL.GetValue(ID, "RARev", "") = 1 Then
+        If TL.GetValue(ID, "RARev", "") = "1" Then
             RAAxisRev = 1
         Else
             RAAxisRev = 0
         End If
 
         ' As above but for Dec Axis
-        If TL.GetValue(ID, "DECRev", "") = 1 Then
+        If TL.GetValue(ID, "DECRev", "") = "1" Then
             DecAxisRev = 1
         Else
             DecAxisRev = 0
