@@ -27,7 +27,8 @@ Public Class TelescopeTests
 
     <Fact>
     Public Sub ConnectOpensTheGuiderAndDisconnectClosesIt()
-        Dim T As ITelescope = New Telescope()
+        ' A host creates the driver by its ProgID.
+        Dim T As ITelescope = CreateObject("ASCOM.USB_Guider.Telescope")
         T.Connected = True
         Assert.True(T.Connected)
         T.Connected = False
