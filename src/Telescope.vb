@@ -22,7 +22,7 @@ Public Class Telescope
     ' _USB_Guider from being created and used as the [default] interface
 
 
-    Private Const ID As String = "ASCOM.USB_Guider.Telescope"
+    Friend Const ID As String = "ASCOM.USB_Guider.Telescope"
 
     '
     ' Driver Error numbers (add errors as needed, starting at 1).
