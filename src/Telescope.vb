@@ -526,10 +526,11 @@ Public Class Telescope
         ProfileDecAggAfterConversion = TL.GetValue(ID, "DECAgg", "")
 
         ' Stored strength values are in tenths. "10" leaves pulses unchanged, "15" gives 1.5
-        ' and "5" gives 0.5. Val reads only a leading number and returns 0 for text it cannot
-        ' read, which makes every pulse on that axis 0 ms long.
-        DurationAFactor = Val(ProfileRAAggAfterConversion) / 10
-        DurationBFactor = Val(ProfileDecAggAfterConversion) / 10
+        ' and "5" gives 0.5. Where nothing is stored yet, the factor stays 1.0. Val reads only a
+        ' leading number and returns 0 for text it cannot read, which makes every pulse on that
+        ' axis 0 ms long.
+        If ProfileRAAggAfterConversion <> "" Then DurationAFactor = Val(ProfileRAAggAfterConversion) / 10
+        If ProfileDecAggAfterConversion <> "" Then DurationBFactor = Val(ProfileDecAggAfterConversion) / 10
 
         ' Set the text characters that will be passed to the Guider firmware
         Dim CommandTypeString As String = ""

@@ -62,11 +62,11 @@ Public Class TelescopeTests
     End Sub
 
     <Fact>
-    Public Sub PulseGuideWithNothingStoredDoesNotThrow()
+    Public Sub PulseGuideWithNothingStoredSendsThePulseAsAsked()
         Telescope.UnregisterASCOM(GetType(Telescope))
         Dim T As ITelescope = New Telescope()
         T.Connected = True
-        GuiderOutput(Sub() T.PulseGuide(GuideDirections.guideWest, 100))
+        Assert.Contains("USB Guider stand-in: West 100 ms", GuiderOutput(Sub() T.PulseGuide(GuideDirections.guideWest, 100)))
     End Sub
 
     <Fact>
