@@ -489,7 +489,7 @@ Public Class Telescope
     Public Sub PulseGuide(ByVal Direction As ASCOM.Interface.GuideDirections, ByVal Duration As Integer) Implements ASCOM.Interface.ITelescope.PulseGuide
 
         'Declare profile instance
-        Dim TL As New ASCOM.Helper.Profile()
+        Dim P As New ASCOM.Helper.Profile()
 
         'Declare variable to hold the unadjusted duration value
         Dim nUnadjustedDuration As Integer
@@ -508,22 +508,22 @@ Public Class Telescope
         Dim DecAxisRev As Integer
 
         ' Get the profile RA Axis Reversal value and test for 1 before setting the numeric equivalent
-        If TL.GetValue(ID, "RARev", "") = "1" Then
+        If P.GetValue(ID, "RARev", "") = "1" Then
             RAAxisRev = 1
         Else
             RAAxisRev = 0
         End If
 
         ' As above but for Dec Axis
-        If TL.GetValue(ID, "DECRev", "") = "1" Then
+        If P.GetValue(ID, "DECRev", "") = "1" Then
             DecAxisRev = 1
         Else
             DecAxisRev = 0
         End If
 
 
-        ProfileRAAggAfterConversion = TL.GetValue(ID, "RAAgg", "")
-        ProfileDecAggAfterConversion = TL.GetValue(ID, "DECAgg", "")
+        ProfileRAAggAfterConversion = P.GetValue(ID, "RAAgg", "")
+        ProfileDecAggAfterConversion = P.GetValue(ID, "DECAgg", "")
 
         ' Stored strength values are in tenths. "10" leaves pulses unchanged, "15" gives 1.5
         ' and "5" gives 0.5. Where nothing is stored yet, the factor stays 1.0. Val reads only a
